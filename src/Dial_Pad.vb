@@ -89,7 +89,7 @@ Public Class Dial_Pad
         PSTNAttributes = Config.AppSettings.Settings("PSTNAttributes").Value.Split(";")
         ' The setting is "Width;Height;Top;Left", the same order saved on close and dial. It needs
         ' at least four numeric fields, because the strings are converted to Integer implicitly.
-        If IsOnScreen(PSTNAttributes(3), PSTNAttributes(2), PSTNAttributes(0), PSTNAttributes(1)) Then
+        If IsOnScreen(PSTNAttributes(3), If(PSTNAttributes(2) = "-1", 0, PSTNAttributes(2)), PSTNAttributes(0), PSTNAttributes(1)) Then
             Me.Width = PSTNAttributes(0)
             Me.Height = PSTNAttributes(1)
             ' A Top of "-1" keeps the size but leaves the position to the form's start position.
@@ -303,7 +303,7 @@ Public Class Dial_Pad
                         TextBox1.SelectionStart = Backspace + 1
                     Case 3
                         PSTN_Contacts.StartPosition = FormStartPosition.CenterParent
-                        PSTN_Contacts.ShowDialog()
+                        PSTN_Contacts.ShowDialog(Me)
                     Case 4
                         Backspace = TextBox1.SelectionStart()
                         TextBox1.Text = TextBox1.Text.Insert(Backspace, "4")
@@ -366,6 +366,8 @@ Public Class Dial_Pad
   Handles MyBase.Load
         Dim Labels(16) As Label
         Dim Config = ConfigurationManager.OpenExeConfiguration(ConfigurationUserLevel.None)
+        AddHandler AppDomain.CurrentDomain.UnhandledException, AddressOf MYExnHandler
+        AddHandler Application.ThreadException, AddressOf MYThreadHandler
         ScreenPosition()
         Me.Show()
 
@@ -451,7 +453,7 @@ Public Class Dial_Pad
             Case "NumPad0", "D0"
                 Form1.PSTNGroup(13).BackColor = Color.YellowGreen
                 Form1.PSTNGroup(13).ForeColor = Color.Black
-            Case "Return"
+            Case "Return", "Enter"
                 DoCall()
             Case Else
                 Exit Sub
