@@ -43,7 +43,13 @@ Public Class Dial_Pad
     ' General handlers  
     ' ======================================================================================================================
 
-    Private Sub MYExnHandler(sender As Object, e As System.UnhandledExceptionEventArgs)
+    Shared Sub New()
+        ' The handlers serve the whole program, so they are registered once.
+        AddHandler AppDomain.CurrentDomain.UnhandledException, AddressOf MYExnHandler
+        AddHandler Application.ThreadException, AddressOf MYThreadHandler
+    End Sub
+
+    Private Shared Sub MYExnHandler(sender As Object, e As System.UnhandledExceptionEventArgs)
         ' This should not happen but just in case ! 
         Dim ex As Exception = e.ExceptionObject
         ' Either handler logs the error and closes the whole application. The thread handler
@@ -52,7 +58,7 @@ Public Class Dial_Pad
         Form1.EventLog("Error " & ex.ToString)
         Form1.DoClose() 'Shutdown application
     End Sub
-    Private Sub MYThreadHandler(sender As Object, e As System.Threading.ThreadExceptionEventArgs)
+    Private Shared Sub MYThreadHandler(sender As Object, e As System.Threading.ThreadExceptionEventArgs)
         ' This should not happen but just in case ! 
         Form1.EventQueue.Rows.Add("Error", "Code 10 " & e.Exception.StackTrace.ToString, "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", Form1.UserId)
         Form1.EventLog("Error " & e.Exception.StackTrace.ToString)
@@ -366,8 +372,6 @@ Public Class Dial_Pad
   Handles MyBase.Load
         Dim Labels(16) As Label
         Dim Config = ConfigurationManager.OpenExeConfiguration(ConfigurationUserLevel.None)
-        AddHandler AppDomain.CurrentDomain.UnhandledException, AddressOf MYExnHandler
-        AddHandler Application.ThreadException, AddressOf MYThreadHandler
         ScreenPosition()
         Me.Show()
 
