@@ -23,7 +23,7 @@ Public Class Form1
 
     ' The data files ship beside the program.
     Public Function DataFile(ByVal Name As String) As String
-        Return IO.Path.Combine(My.Application.Info.DirectoryPath, Name)
+        Return IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, Name)
     End Function
 
     Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
