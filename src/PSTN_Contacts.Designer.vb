@@ -28,6 +28,7 @@ Partial Class PSTN_Contacts
         'DataGridView1
         '
         Me.DataGridView1.AllowUserToAddRows = False
+        Me.DataGridView1.AutoSizeColumnsMode = System.Windows.Forms.DataGridViewAutoSizeColumnsMode.Fill
         Me.DataGridView1.DefaultCellStyle.DataSourceNullValue = ""
         Me.DataGridView1.Dock = System.Windows.Forms.DockStyle.Fill
         Me.DataGridView1.Name = "DataGridView1"
@@ -38,7 +39,7 @@ Partial Class PSTN_Contacts
         Me.Button1.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.Button1.Dock = System.Windows.Forms.DockStyle.Bottom
         Me.Button1.Name = "Button1"
-        Me.Button1.Size = New System.Drawing.Size(500, 30)
+        Me.Button1.Size = New System.Drawing.Size(360, 30)
         Me.Button1.TabIndex = 1
         Me.Button1.Text = "Close"
         '
@@ -46,7 +47,7 @@ Partial Class PSTN_Contacts
         '
         Me.Button2.Dock = System.Windows.Forms.DockStyle.Bottom
         Me.Button2.Name = "Button2"
-        Me.Button2.Size = New System.Drawing.Size(500, 30)
+        Me.Button2.Size = New System.Drawing.Size(360, 30)
         Me.Button2.TabIndex = 2
         Me.Button2.Text = "Add"
         '
@@ -54,7 +55,7 @@ Partial Class PSTN_Contacts
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
-        Me.ClientSize = New System.Drawing.Size(500, 300)
+        Me.ClientSize = New System.Drawing.Size(360, 240)
         Me.Controls.Add(Me.DataGridView1)
         Me.Controls.Add(Me.Button2)
         Me.Controls.Add(Me.Button1)
