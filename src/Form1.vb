@@ -36,7 +36,8 @@ Public Class Form1
         Next
 
         ' The connections: 48 rows of 41 columns, the configured ones first, the others idle. Columns 2
-        ' (line), 3 (call state), 24 (SIP account index) and 30 (mute flag) are numbers, the rest text.
+        ' (line), 3 (call state), 24 (SIP account index) and 30 (mute flag) are numbers, the rest text;
+        ' a column that the data file leaves out gets its default, as the pad compares them all.
         For I = 0 To 40
             Dim Numeric As Boolean = I = 2 Or I = 3 Or I = 24 Or I = 30
             dt.Columns.Add("Col" & I, If(Numeric, GetType(Integer), GetType(String))).DefaultValue = If(Numeric, 0, "")
