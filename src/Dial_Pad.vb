@@ -648,6 +648,9 @@ Public Class Dial_Pad
                             selected = Replace(selected, "X", "")
                             selected = Replace(selected, ".", "")
                             selected = Replace(selected, "(0)", "")
+                            If Mid(selected, 1, 2) = "00" Then
+                                selected = Mid(selected, 3, Len(selected) - 2)
+                            End If
                             ' we have a match ver num
 
                             If selected = DialTo Then
