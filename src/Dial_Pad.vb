@@ -28,7 +28,7 @@ Public Class Dial_Pad
     Public Shared Function ReleaseCapture() As Boolean
     End Function
 
-    Private Sub Form1_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Label1.MouseDown, Panel1.MouseDown, PictureBox1.MouseDown
+    Private Sub Header_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Label1.MouseDown, Panel1.MouseDown, PictureBox1.MouseDown
         If e.Button = Windows.Forms.MouseButtons.Left Then
             ' Capture is released first so the pressed control stops taking the mouse. The caption
             ' hit-test then lets Windows drag the window as if by its title bar, which
@@ -409,7 +409,7 @@ Public Class Dial_Pad
     End Sub
 
 
-    Private Sub Form13_KeyDown(sender As Object, e As KeyEventArgs) Handles MyBase.KeyDown
+    Private Sub Dial_Pad_KeyDown(sender As Object, e As KeyEventArgs) Handles MyBase.KeyDown
         Dim Config = ConfigurationManager.OpenExeConfiguration(ConfigurationUserLevel.None)
         Dim keybuf As String
 
@@ -465,7 +465,7 @@ Public Class Dial_Pad
 
     End Sub
 
-    Private Sub Form13_KeyUp(sender As Object, e As KeyEventArgs) Handles MyBase.KeyUp
+    Private Sub Dial_Pad_KeyUp(sender As Object, e As KeyEventArgs) Handles MyBase.KeyUp
         Dim Config = ConfigurationManager.OpenExeConfiguration(ConfigurationUserLevel.None)
         Dim keybuf As String
         keybuf = e.KeyCode.ToString
@@ -735,7 +735,7 @@ Public Class Dial_Pad
         TextBox1.SelectionStart = TextBox1.Text.Length
         TextBox1.Focus()
     End Sub
-    Private Sub Form13_Resize(sender As Object, e As EventArgs) Handles MyBase.Resize
+    Private Sub Dial_Pad_Resize(sender As Object, e As EventArgs) Handles MyBase.Resize
         ' Resize also fires while sizes are set during construction and in ScreenPosition, so
         ' layout waits for ApplicationInitiated.
         If Form1.ApplicationInitiated Then
