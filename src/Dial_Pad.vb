@@ -287,7 +287,7 @@ Public Class Dial_Pad
 
     Public Sub MouseClickEvent(sender As Object, e As EventArgs)
         Dim I As Integer
-        Dim Backspace As Integer
+        Dim Caret As Integer
         For i = 0 To 15
             If sender Is Form1.PSTNGroup(i) Then
                 Select Case i
@@ -296,49 +296,49 @@ Public Class Dial_Pad
                         ' Setting Text resets the caret, so its position is saved first and
                         ' restored one past the inserted digit. MaxLength only limits typed input,
                         ' so digits inserted here can go past 50.
-                        Backspace = TextBox1.SelectionStart()
-                        TextBox1.Text = TextBox1.Text.Insert(Backspace, "1")
-                        TextBox1.SelectionStart = Backspace + 1
+                        Caret = TextBox1.SelectionStart
+                        TextBox1.Text = TextBox1.Text.Insert(Caret, "1")
+                        TextBox1.SelectionStart = Caret + 1
                     Case 1
-                        Backspace = TextBox1.SelectionStart()
-                        TextBox1.Text = TextBox1.Text.Insert(Backspace, "2")
-                        TextBox1.SelectionStart = Backspace + 1
+                        Caret = TextBox1.SelectionStart
+                        TextBox1.Text = TextBox1.Text.Insert(Caret, "2")
+                        TextBox1.SelectionStart = Caret + 1
                     Case 2
-                        Backspace = TextBox1.SelectionStart()
-                        TextBox1.Text = TextBox1.Text.Insert(Backspace, "3")
-                        TextBox1.SelectionStart = Backspace + 1
+                        Caret = TextBox1.SelectionStart
+                        TextBox1.Text = TextBox1.Text.Insert(Caret, "3")
+                        TextBox1.SelectionStart = Caret + 1
                     Case 3
                         PSTN_Contacts.StartPosition = FormStartPosition.CenterParent
                         PSTN_Contacts.ShowDialog(Me)
                     Case 4
-                        Backspace = TextBox1.SelectionStart()
-                        TextBox1.Text = TextBox1.Text.Insert(Backspace, "4")
-                        TextBox1.SelectionStart = Backspace + 1
+                        Caret = TextBox1.SelectionStart
+                        TextBox1.Text = TextBox1.Text.Insert(Caret, "4")
+                        TextBox1.SelectionStart = Caret + 1
                     Case 5
-                        Backspace = TextBox1.SelectionStart()
-                        TextBox1.Text = TextBox1.Text.Insert(Backspace, "5")
-                        TextBox1.SelectionStart = Backspace + 1
+                        Caret = TextBox1.SelectionStart
+                        TextBox1.Text = TextBox1.Text.Insert(Caret, "5")
+                        TextBox1.SelectionStart = Caret + 1
                     Case 6
-                        Backspace = TextBox1.SelectionStart()
-                        TextBox1.Text = TextBox1.Text.Insert(Backspace, "6")
-                        TextBox1.SelectionStart = Backspace + 1
+                        Caret = TextBox1.SelectionStart
+                        TextBox1.Text = TextBox1.Text.Insert(Caret, "6")
+                        TextBox1.SelectionStart = Caret + 1
                     Case 7
                         ' An empty Redial leaves the current text alone.
                         If Form1.Redial <> "" Then
                             TextBox1.Text = Form1.Redial
                         End If
                     Case 8
-                        Backspace = TextBox1.SelectionStart()
-                        TextBox1.Text = TextBox1.Text.Insert(Backspace, "7")
-                        TextBox1.SelectionStart = Backspace + 1
+                        Caret = TextBox1.SelectionStart
+                        TextBox1.Text = TextBox1.Text.Insert(Caret, "7")
+                        TextBox1.SelectionStart = Caret + 1
                     Case 9
-                        Backspace = TextBox1.SelectionStart()
-                        TextBox1.Text = TextBox1.Text.Insert(Backspace, "8")
-                        TextBox1.SelectionStart = Backspace + 1
+                        Caret = TextBox1.SelectionStart
+                        TextBox1.Text = TextBox1.Text.Insert(Caret, "8")
+                        TextBox1.SelectionStart = Caret + 1
                     Case 10
-                        Backspace = TextBox1.SelectionStart()
-                        TextBox1.Text = TextBox1.Text.Insert(Backspace, "9")
-                        TextBox1.SelectionStart = Backspace + 1
+                        Caret = TextBox1.SelectionStart
+                        TextBox1.Text = TextBox1.Text.Insert(Caret, "9")
+                        TextBox1.SelectionStart = Caret + 1
                     Case 11
                         TextBox1.Text = ""
                         ' Clear also returns the contact pick to the placeholder so DoCall does
@@ -347,18 +347,18 @@ Public Class Dial_Pad
                     Case 12
 
                     Case 13
-                        Backspace = TextBox1.SelectionStart()
-                        TextBox1.Text = TextBox1.Text.Insert(Backspace, "0")
-                        TextBox1.SelectionStart = Backspace + 1
+                        Caret = TextBox1.SelectionStart
+                        TextBox1.Text = TextBox1.Text.Insert(Caret, "0")
+                        TextBox1.SelectionStart = Caret + 1
                     Case 14
 
                     Case 15
-                        Backspace = TextBox1.SelectionStart()
+                        Caret = TextBox1.SelectionStart
                         ' With the caret at the start there is nothing before it to remove.
-                        If Backspace > 0 Then
+                        If Caret > 0 Then
                             ' remove character
-                            TextBox1.Text = TextBox1.Text.Remove(Backspace - 1, 1)
-                            TextBox1.SelectionStart = Backspace - 1
+                            TextBox1.Text = TextBox1.Text.Remove(Caret - 1, 1)
+                            TextBox1.SelectionStart = Caret - 1
                         End If
                 End Select
                 Exit For
@@ -521,7 +521,7 @@ Public Class Dial_Pad
         Dim FreeLine As Integer
         Dim FreeRow As Integer
         Dim selected As String
-        Dim ninfound As Boolean
+        Dim ContactFound As Boolean
 
         ' user pressed dial button
         If TextBox1.Text <> "" Then
@@ -636,7 +636,7 @@ Public Class Dial_Pad
                         Form1.dt.Rows(FreeRow).Item(8) = ComboBox1.Text
                     Else
 
-                        ninfound = False
+                        ContactFound = False
                         ' Contact numbers get the same replacements as DialTo so that formatting
                         ' differences still match. The first match wins.
                         For I = 0 To Form1.Contacts.Rows.Count - 1
@@ -655,14 +655,14 @@ Public Class Dial_Pad
 
                             If selected = DialTo Then
                                 Form1.dt.Rows(FreeRow).Item(8) = (Form1.Contacts.Rows(I).Item(0))
-                                ninfound = True
+                                ContactFound = True
                                 Exit For
                             End If
                         Next
 
                         ' With no matching contact, the digits themselves become the call's
                         ' display name.
-                        If Not ninfound Then
+                        If Not ContactFound Then
                             Form1.dt.Rows(FreeRow).Item(8) = DialTo
                         End If
                     End If
