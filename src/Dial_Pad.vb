@@ -218,7 +218,6 @@ Public Class Dial_Pad
 
     End Sub
     Public Sub MouseEnterEvent(sender As Object, e As EventArgs)
-        Dim Config = ConfigurationManager.OpenExeConfiguration(ConfigurationUserLevel.None)
         For i = 0 To 15
             If sender Is Form1.PSTNGroup(i) Then
                 Form1.PSTNGroup(i).BackColor = Color.YellowGreen
@@ -229,7 +228,6 @@ Public Class Dial_Pad
 
     End Sub
     Public Sub MouseLeaveEvent(sender As Object, e As EventArgs)
-        Dim Config = ConfigurationManager.OpenExeConfiguration(ConfigurationUserLevel.None)
         For i = 0 To 15
             If sender Is Form1.PSTNGroup(i) Then
                 Form1.PSTNGroup(i).BackColor = System.Drawing.Color.FromArgb(CType(CType(61, Byte), Integer), CType(CType(60, Byte), Integer), CType(CType(57, Byte), Integer))
@@ -242,7 +240,6 @@ Public Class Dial_Pad
 
 
     Public Sub OtherEnterEvent(sender As Object, e As EventArgs)
-        Dim Config = ConfigurationManager.OpenExeConfiguration(ConfigurationUserLevel.None)
         For i = 0 To 5
             If sender Is Form1.OtherGroup(i) Then
                 Form1.OtherGroup(i).BackColor = Color.YellowGreen
@@ -253,7 +250,6 @@ Public Class Dial_Pad
 
     End Sub
     Public Sub OtherLeaveEvent(sender As Object, e As EventArgs)
-        Dim Config = ConfigurationManager.OpenExeConfiguration(ConfigurationUserLevel.None)
         For i = 0 To 5
             If sender Is Form1.OtherGroup(i) Then
                 Form1.OtherGroup(i).BackColor = System.Drawing.Color.FromArgb(CType(CType(61, Byte), Integer), CType(CType(60, Byte), Integer), CType(CType(57, Byte), Integer))
@@ -370,8 +366,6 @@ Public Class Dial_Pad
 
     Private Sub LoadPage(ByVal sender As System.Object, ByVal e As System.EventArgs) _
   Handles MyBase.Load
-        Dim Labels(16) As Label
-        Dim Config = ConfigurationManager.OpenExeConfiguration(ConfigurationUserLevel.None)
         ScreenPosition()
         Me.Show()
 
@@ -410,7 +404,6 @@ Public Class Dial_Pad
 
 
     Private Sub Dial_Pad_KeyDown(sender As Object, e As KeyEventArgs) Handles MyBase.KeyDown
-        Dim Config = ConfigurationManager.OpenExeConfiguration(ConfigurationUserLevel.None)
         Dim keybuf As String
 
         ' KeyPreview sends keys here first. Focus puts the keystroke into TextBox1, which does the
@@ -466,7 +459,6 @@ Public Class Dial_Pad
     End Sub
 
     Private Sub Dial_Pad_KeyUp(sender As Object, e As KeyEventArgs) Handles MyBase.KeyUp
-        Dim Config = ConfigurationManager.OpenExeConfiguration(ConfigurationUserLevel.None)
         Dim keybuf As String
         keybuf = e.KeyCode.ToString
 
@@ -537,7 +529,6 @@ Public Class Dial_Pad
             ' The call goes ahead only when the chosen row's column 3 holds 0, 5, 6 or 7. Any
             ' other value leaves the window open and nothing changes.
             If Form1.dt.Rows(FreeRow).Item(3) = 0 Or Form1.dt.Rows(FreeRow).Item(3) = 5 Or Form1.dt.Rows(FreeRow).Item(3) = 6 Or Form1.dt.Rows(FreeRow).Item(3) = 7 Then
-                Config = ConfigurationManager.OpenExeConfiguration(ConfigurationUserLevel.None)
                 Config.AppSettings.Settings("PSTNAttributes").Value = Me.Width & ";" & Me.Height & ";" & Me.Top & ";" & Me.Left
                 Config.Save(ConfigurationSaveMode.Modified)
                 ConfigurationManager.RefreshSection("appSettings")
