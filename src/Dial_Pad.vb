@@ -230,7 +230,7 @@ Public Class Dial_Pad
     Public Sub MouseLeaveEvent(sender As Object, e As EventArgs)
         For i = 0 To 15
             If sender Is Form1.PSTNGroup(i) Then
-                Form1.PSTNGroup(i).BackColor = System.Drawing.Color.FromArgb(CType(CType(61, Byte), Integer), CType(CType(60, Byte), Integer), CType(CType(57, Byte), Integer))
+                Form1.PSTNGroup(i).BackColor = System.Drawing.Color.FromArgb(61, 60, 57)
                 Form1.PSTNGroup(i).ForeColor = Color.White
                 Exit For
             End If
@@ -252,7 +252,7 @@ Public Class Dial_Pad
     Public Sub OtherLeaveEvent(sender As Object, e As EventArgs)
         For i = 0 To 5
             If sender Is Form1.OtherGroup(i) Then
-                Form1.OtherGroup(i).BackColor = System.Drawing.Color.FromArgb(CType(CType(61, Byte), Integer), CType(CType(60, Byte), Integer), CType(CType(57, Byte), Integer))
+                Form1.OtherGroup(i).BackColor = System.Drawing.Color.FromArgb(61, 60, 57)
                 Form1.OtherGroup(i).ForeColor = Color.White
                 Exit For
             End If
@@ -379,11 +379,11 @@ Public Class Dial_Pad
         TextBox1.Text = ""
         TextBox1.Focus()
         For I = 0 To 5
-            Form1.OtherGroup(I).BackColor = System.Drawing.Color.FromArgb(CType(CType(61, Byte), Integer), CType(CType(60, Byte), Integer), CType(CType(57, Byte), Integer))
+            Form1.OtherGroup(I).BackColor = System.Drawing.Color.FromArgb(61, 60, 57)
             Form1.OtherGroup(I).ForeColor = Color.White
         Next
         For I = 0 To 15
-            Form1.PSTNGroup(I).BackColor = System.Drawing.Color.FromArgb(CType(CType(61, Byte), Integer), CType(CType(60, Byte), Integer), CType(CType(57, Byte), Integer))
+            Form1.PSTNGroup(I).BackColor = System.Drawing.Color.FromArgb(61, 60, 57)
             Form1.PSTNGroup(I).ForeColor = Color.White
         Next
 
@@ -465,43 +465,43 @@ Public Class Dial_Pad
         ' The idle colour here matches the one set in LoadPage and MouseLeaveEvent.
         Select Case keybuf
             Case "NumPad1", "D1"
-                Form1.PSTNGroup(0).BackColor = Color.FromArgb(CType(CType(61, Byte), Integer), CType(CType(60, Byte), Integer), CType(CType(57, Byte), Integer))
+                Form1.PSTNGroup(0).BackColor = Color.FromArgb(61, 60, 57)
                 Form1.PSTNGroup(0).ForeColor = Color.White
                 Exit Sub
             Case "NumPad2", "D2"
-                Form1.PSTNGroup(1).BackColor = Color.FromArgb(CType(CType(61, Byte), Integer), CType(CType(60, Byte), Integer), CType(CType(57, Byte), Integer))
+                Form1.PSTNGroup(1).BackColor = Color.FromArgb(61, 60, 57)
                 Form1.PSTNGroup(1).ForeColor = Color.White
                 Exit Sub
             Case "NumPad3", "D3"
-                Form1.PSTNGroup(2).BackColor = Color.FromArgb(CType(CType(61, Byte), Integer), CType(CType(60, Byte), Integer), CType(CType(57, Byte), Integer))
+                Form1.PSTNGroup(2).BackColor = Color.FromArgb(61, 60, 57)
                 Form1.PSTNGroup(2).ForeColor = Color.White
                 Exit Sub
             Case "NumPad4", "D4"
-                Form1.PSTNGroup(4).BackColor = Color.FromArgb(CType(CType(61, Byte), Integer), CType(CType(60, Byte), Integer), CType(CType(57, Byte), Integer))
+                Form1.PSTNGroup(4).BackColor = Color.FromArgb(61, 60, 57)
                 Form1.PSTNGroup(4).ForeColor = Color.White
                 Exit Sub
             Case "NumPad5", "D5"
-                Form1.PSTNGroup(5).BackColor = Color.FromArgb(CType(CType(61, Byte), Integer), CType(CType(60, Byte), Integer), CType(CType(57, Byte), Integer))
+                Form1.PSTNGroup(5).BackColor = Color.FromArgb(61, 60, 57)
                 Form1.PSTNGroup(5).ForeColor = Color.White
                 Exit Sub
             Case "NumPad6", "D6"
-                Form1.PSTNGroup(6).BackColor = Color.FromArgb(CType(CType(61, Byte), Integer), CType(CType(60, Byte), Integer), CType(CType(57, Byte), Integer))
+                Form1.PSTNGroup(6).BackColor = Color.FromArgb(61, 60, 57)
                 Form1.PSTNGroup(6).ForeColor = Color.White
                 Exit Sub
             Case "NumPad7", "D7"
-                Form1.PSTNGroup(8).BackColor = Color.FromArgb(CType(CType(61, Byte), Integer), CType(CType(60, Byte), Integer), CType(CType(57, Byte), Integer))
+                Form1.PSTNGroup(8).BackColor = Color.FromArgb(61, 60, 57)
                 Form1.PSTNGroup(8).ForeColor = Color.White
                 Exit Sub
             Case "NumPad8", "D8"
-                Form1.PSTNGroup(9).BackColor = Color.FromArgb(CType(CType(61, Byte), Integer), CType(CType(60, Byte), Integer), CType(CType(57, Byte), Integer))
+                Form1.PSTNGroup(9).BackColor = Color.FromArgb(61, 60, 57)
                 Form1.PSTNGroup(9).ForeColor = Color.White
                 Exit Sub
             Case "NumPad9", "D9"
-                Form1.PSTNGroup(10).BackColor = Color.FromArgb(CType(CType(61, Byte), Integer), CType(CType(60, Byte), Integer), CType(CType(57, Byte), Integer))
+                Form1.PSTNGroup(10).BackColor = Color.FromArgb(61, 60, 57)
                 Form1.PSTNGroup(10).ForeColor = Color.White
                 Exit Sub
             Case "NumPad0", "D0"
-                Form1.PSTNGroup(13).BackColor = Color.FromArgb(CType(CType(61, Byte), Integer), CType(CType(60, Byte), Integer), CType(CType(57, Byte), Integer))
+                Form1.PSTNGroup(13).BackColor = Color.FromArgb(61, 60, 57)
                 Form1.PSTNGroup(13).ForeColor = Color.White
                 Exit Sub
 
@@ -585,11 +585,11 @@ Public Class Dial_Pad
 
                 ' The devices and the account index are written before ApplyConfig so the call
                 ' started below uses them.
-                CType(Form1.PhoneConfig, SIPVoipSDK.IConfig).ActivePlaybackDevice = Config.AppSettings.Settings("Speaker").Value
-                CType(Form1.PhoneConfig, SIPVoipSDK.IConfig).ActiveRecordDevice = Config.AppSettings.Settings("Microphone").Value
+                Form1.PhoneConfig.ActivePlaybackDevice = Config.AppSettings.Settings("Speaker").Value
+                Form1.PhoneConfig.ActiveRecordDevice = Config.AppSettings.Settings("Microphone").Value
 
                 ' Setting up Active calling SIP server 
-                CType(Form1.PhoneConfig, SIPVoipSDK.IConfig).ExSipAccount_SetDefaultIdx(Form1.dt.Rows(FreeRow).Item(24))
+                Form1.PhoneConfig.ExSipAccount_SetDefaultIdx(Form1.dt.Rows(FreeRow).Item(24))
                 Form1.AbtoPhone.ApplyConfig()
 
 
