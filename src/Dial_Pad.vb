@@ -614,7 +614,7 @@ Public Class Dial_Pad
                 If IsNumeric(DialTo) Then
                     ' Redial and History keep the text as typed, not the normalised digits.
                     Form1.Redial = TextBox1.Text
-                    Form1.History.Rows.Add((Now.ToString("dd MMM HH:mm")) & " " & "Outgoing " & TextBox1.Text, TextBox1.Text)
+                    Form1.History.Rows.Add(Now.ToString("dd MMM HH:mm") & " Outgoing " & TextBox1.Text, TextBox1.Text)
 
                     ' Put all the connection in the SIP string for a SIP call
                     Form1.AbtoPhone.StartCall2("sips:" & Form1.dt.Rows(FreeRow).Item(40) & DialTo & "@" & Form1.dt.Rows(FreeRow).Item(14) & ":5061")
@@ -645,7 +645,7 @@ Public Class Dial_Pad
                             ' we have a match ver num
 
                             If selected = DialTo Then
-                                Form1.dt.Rows(FreeRow).Item(8) = (Form1.Contacts.Rows(I).Item(0))
+                                Form1.dt.Rows(FreeRow).Item(8) = Form1.Contacts.Rows(I).Item(0)
                                 ContactFound = True
                                 Exit For
                             End If
